@@ -1768,7 +1768,7 @@ Partial Public Class Inventory_DocumentTemplate
                         flag = orderNum(1)
 
                         If flag = "1" Then
-                            materialOrdering = 10
+                            materialOrdering = 0
                         ElseIf flag = "2" Then
                             materialOrdering = CInt(orderNum(2))
                         ElseIf flag = "3" Then
@@ -1816,7 +1816,7 @@ Partial Public Class Inventory_DocumentTemplate
                         flag = orderNum(1)
 
                         If flag = "1" Then
-                            materialOrdering = 10
+                            materialOrdering = 0
                         ElseIf flag = "2" Then
                             materialOrdering = CInt(orderNum(2))
                         ElseIf flag = "3" Then

@@ -1,0 +1,36 @@
+Imports System.Configuration
+Imports MySql.Data.MySqlClient
+
+Namespace POSMySQL.POSControl
+    Public Class CDBUtil
+
+        Public Function EstablishConnection() As MySqlConnection
+            Dim cnn As New MySqlConnection("Server=" & ConfigurationManager.AppSettings("DBServer") & ";Database=" & ConfigurationManager.AppSettings("DBName") & _
+                ";Uid=" & ConfigurationManager.AppSettings("DBUser") & ";Pwd=" & ConfigurationManager.AppSettings("DBPassword") & ";CharSet=utf8mb4;SslMode=None;AllowUserVariables=True")
+            cnn.Open()
+            Return cnn
+        End Function
+
+        ' Values are bound to @p0, @p1, ... in the order given.
+        Private Function NewCommand(ByVal sql As String, ByVal cnn As MySqlConnection, ByVal values() As Object) As MySqlCommand
+            Dim cmd As New MySqlCommand(sql, cnn)
+            For i As Integer = 0 To values.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, values(i))
+            Next
+            Return cmd
+        End Function
+
+        Public Function List(ByVal sql As String, ByVal cnn As MySqlConnection, ByVal ParamArray values() As Object) As DataTable
+            Dim dt As New DataTable
+            Using da As New MySqlDataAdapter(NewCommand(sql, cnn, values))
+                da.Fill(dt)
+            End Using
+            Return dt
+        End Function
+
+        Public Function sqlExecute(ByVal sql As String, ByVal cnn As MySqlConnection, ByVal ParamArray values() As Object) As Integer
+            Return NewCommand(sql, cnn, values).ExecuteNonQuery()
+        End Function
+
+    End Class
+End Namespace
