@@ -1,0 +1,48 @@
+Imports System.Web
+Imports System.Text
+Imports MySql.Data.MySqlClient
+Imports POSMySQL.POSControl
+
+Partial Public Class Inventory_SearchMaterials
+    Inherits System.Web.UI.Page
+
+    Private objDB As New CDBUtil()
+    Private objCnn As New MySqlConnection
+
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
+        If Not User.Identity.IsAuthenticated Or Not IsNumeric(Request.QueryString("LangID")) Then
+            Response.Redirect("../logout.aspx")
+        End If
+        objCnn = objDB.EstablishConnection()
+        If Not Page.IsPostBack Then ShowList()
+    End Sub
+
+    Protected Sub btnSearch_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSearch.Click
+        ShowList()
+    End Sub
+
+    Private Function Q(ByVal name As String) As Integer
+        Return CInt(Val(Request.QueryString(name)))
+    End Function
+
+    Private Sub ShowList()
+        Dim back As String = "DocumentTemplate.aspx?Action=" & Q("Action") & "&DocumentID=" & Q("DocumentID") & "&DocumentShopID=" & Q("DocumentShopID") & "&selMaterial=1&MaterialCode="
+        Dim pms As String = "&LangID=" & Q("LangID") & "&StaffID=" & Q("StaffID") & "&StaffRoleID=" & Q("StaffRoleID") & "&InvenID=" & Q("InvenID")
+        If Request.QueryString("DocumentTypeID") IsNot Nothing Then pms &= "&DocumentTypeID=" & Q("DocumentTypeID")
+        ' Document type 12 (prefinished production) takes only prefinished materials.
+        Dim dt As DataTable = objDB.List("SELECT MaterialCode, MaterialName FROM materials WHERE (MaterialCode LIKE @p0 OR MaterialName LIKE @p0)" &
+            If(Q("DocumentTypeID") = 12, " AND IsPrefinish=1", "") & " ORDER BY MaterialCode", objCnn, "%" & txtSearch.Text.Trim() & "%")
+        Dim sb As New StringBuilder("<table border=""1"" cellpadding=""3""><tr><th>Code</th><th>Name</th></tr>")
+        For Each dr As DataRow In dt.Rows
+            Dim url As String = back & HttpUtility.UrlEncode(dr("MaterialCode")).Replace("'", "%27") & pms
+            sb.Append("<tr><td><a href=""#"" onclick=""pick('" & url & "');return false;"">" & HttpUtility.HtmlEncode(dr("MaterialCode")) & "</a></td>")
+            sb.Append("<td>" & HttpUtility.HtmlEncode(dr("MaterialName")) & "</td></tr>")
+        Next
+        If dt.Rows.Count = 0 Then sb.Append("<tr><td colspan=""2"">No materials found.</td></tr>")
+        ltResult.Text = sb.Append("</table>").ToString()
+    End Sub
+
+    Protected Sub Page_Unload(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Unload
+        objCnn.Close()
+    End Sub
+End Class
