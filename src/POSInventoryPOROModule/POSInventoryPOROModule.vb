@@ -132,7 +132,7 @@ Namespace POSInventoryPOROModule
                 .TemplateCode = dr("TemplateCode"), .TemplateName = dr("TemplateName"), .TemplateNote = dr("TemplateNote"), .TemplateStatus = dr("TemplateStatus"),
                 .VendorID = dr("VendorID"), .VendorGroupID = dr("VendorGroupID"), .DefaultTaxType = dr("DefaultTaxType"),
                 .InsertStaffID = dr("InsertStaffID"), .UpdateStaffID = dr("UpdateStaffID"), .CancelStaffID = dr("CancelStaffID")}
-            If Not IsDBNull(dr("FromDate")) Then docData.FromDate = dr("FromDate")
+            docData.FromDate = If(IsDBNull(dr("FromDate")), Nothing, dr("FromDate"))
             If Not IsDBNull(dr("ToDate")) Then docData.ToDate = dr("ToDate")
 
             Dim sum As DocumentSummary_Data = docData.DocSummary

@@ -10,7 +10,7 @@ Namespace POSInventoryPOROModule
         Public VendorID As Integer
         Public VendorGroupID As Integer
         Public DefaultTaxType As Integer
-        Public FromDate As DateTime
+        Public FromDate As DateTime = Today
         Public ToDate As DateTime
         Public InsertStaffID As Integer
         Public UpdateStaffID As Integer
