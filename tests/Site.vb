@@ -100,14 +100,35 @@ Public Class Site
         Return WebUtility.HtmlDecode(m.Groups(1).Value & m.Groups(2).Value & m.Groups(3).Value)
     End Function
 
-    Public Shared Function Sql(query As String) As DataTable
+    ' Values are bound to @p0, @p1, ... in the order given.
+    Public Shared Function Sql(query As String, ParamArray values() As Object) As DataTable
         Dim table As New DataTable
-        Using da As New MySqlDataAdapter(query, DbConnection) : da.Fill(table) : End Using
+        Using da As New MySqlDataAdapter(query, DbConnection)
+            For i = 0 To values.Length - 1
+                da.SelectCommand.Parameters.AddWithValue("@p" & i, values(i))
+            Next
+            da.Fill(table)
+        End Using
         Return table
     End Function
 
-    Public Shared Function Scalar(query As String) As Object
-        Dim table = Sql(query)
+    Public Shared Function Scalar(query As String, ParamArray values() As Object) As Object
+        Dim table = Sql(query, values)
         Return If(table.Rows.Count = 0, Nothing, table.Rows(0)(0))
+    End Function
+
+    ' A working template of inventory 1 for a test to start from, with lines given as
+    ' {ordering, materialID, unitID, amount, price, discountAmount, discountPercent, vatType}; returns its TemplateID.
+    Public Shared Function MakeTemplate(docType As Integer, code As String, ParamArray lines()() As Object) As Integer
+        Dim id = CInt(Scalar("INSERT INTO documenttemplate (TemplateShopID, DocumentTypeID, TemplateCode, TemplateName, TemplateStatus, InsertStaffID) VALUES (1, @p0, @p1, @p1, 1, 2); SELECT LAST_INSERT_ID()", docType, code))
+        For Each l In lines
+            Sql("INSERT INTO documenttemplatedetail (TemplateID, TemplateShopID, TemplateDetailOrdering, MaterialID, UnitLargeID, Amount, PricePerUnit, DiscountAmount, DiscountPercent, VATType) VALUES (@p0, 1, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8)",
+                {CObj(id)}.Concat(l).ToArray())
+        Next
+        Return id
+    End Function
+
+    Public Shared Function TemplateUrl(id As Integer, Optional action As Integer = 2) As String
+        Return PageUrl & "&Action=" & action & "&DocumentID=" & id & "&DocumentShopID=1"
     End Function
 End Class
