@@ -88,15 +88,11 @@ Namespace POSInventoryPOROModule
 
 #Region "Template"
         Public Function Template_NewTemplateDocument(ByVal documentTypeID As Integer, ByRef docData As DocumentTemplate_Data, ByRef resultText As String) As Boolean
-            Try
-                Dim dt As DataTable = objDB.List("INSERT INTO documenttemplate (TemplateShopID, DocumentTypeID, TemplateStatus, InsertStaffID, InsertDate) VALUES (@p0, @p1, 1, @p2, NOW()); SELECT LAST_INSERT_ID()",
-                    objCnn, inventoryID, documentTypeID, staffID)
-                docData = New DocumentTemplate_Data With {.TemplateID = dt.Rows(0)(0), .TemplateShopID = inventoryID, .DocumentType = documentTypeID, .TemplateStatus = 1, .InsertStaffID = staffID}
-                Return True
-            Catch ex As Exception
-                resultText = ex.Message
-                Return False
-            End Try
+            If Not Execute("INSERT INTO documenttemplate (TemplateShopID, DocumentTypeID, TemplateStatus, InsertStaffID, InsertDate) VALUES (@p0, @p1, 1, @p2, NOW())",
+                resultText, inventoryID, documentTypeID, staffID) Then Return False
+            docData = New DocumentTemplate_Data With {.TemplateID = objDB.List("SELECT LAST_INSERT_ID()", objCnn).Rows(0)(0), .TemplateShopID = inventoryID,
+                .DocumentType = documentTypeID, .TemplateStatus = 1, .InsertStaffID = staffID}
+            Return True
         End Function
 
         Public Function Template_SaveTemplateDataIntoDB(ByRef docData As DocumentTemplate_Data, ByVal templateCode As String, ByVal templateName As String, ByVal templateNote As String, ByRef resultText As String) As Boolean
