@@ -1,24 +1,16 @@
 Imports System.Web
 Imports System.Web.UI.WebControls
-Imports MySql.Data.MySqlClient
-Imports POSMySQL.POSControl
 Imports POSInventoryPOROModule
 Imports ClsWebInventory
 
 Partial Public Class Inventory_DocumentTemplateApplyToShop
-    Inherits System.Web.UI.Page
+    Inherits Inventory_WindowPage
 
-    Private objDB As New CDBUtil()
-    Private objCnn As New MySqlConnection
     Private docData As New DocumentTemplate_Data
     Private langID As Integer = 1
     Private staffID As Integer = 0
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
-        If Not User.Identity.IsAuthenticated Or Not IsNumeric(Request.QueryString("LangID")) Then
-            Response.Redirect("../logout.aspx")
-        End If
-        objCnn = objDB.EstablishConnection()
         langID = Q("LangID")
         staffID = Q("StaffID")
         Dim msg As String = ""
@@ -39,10 +31,6 @@ Partial Public Class Inventory_DocumentTemplateApplyToShop
             If cblShops.Items.Count = 0 Then lblMessage.Text = "There is no other inventory to apply to."
         End If
     End Sub
-
-    Private Function Q(ByVal name As String) As Integer
-        Return CInt(Val(Request.QueryString(name)))
-    End Function
 
     Protected Sub btnApply_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnApply.Click
         Dim names As New List(Of String)
@@ -71,8 +59,4 @@ Partial Public Class Inventory_DocumentTemplateApplyToShop
         Next
         Return True
     End Function
-
-    Protected Sub Page_Unload(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Unload
-        objCnn.Close()
-    End Sub
 End Class

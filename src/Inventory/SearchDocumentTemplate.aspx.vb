@@ -1,21 +1,13 @@
 Imports System.Web
 Imports System.Text
-Imports MySql.Data.MySqlClient
-Imports POSMySQL.POSControl
 Imports ClsWebInventory
 
 Partial Public Class Inventory_SearchDocumentTemplate
-    Inherits System.Web.UI.Page
+    Inherits Inventory_WindowPage
 
-    Private objDB As New CDBUtil()
-    Private objCnn As New MySqlConnection
     Private langID As Integer = 1
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
-        If Not User.Identity.IsAuthenticated Or Not IsNumeric(Request.QueryString("LangID")) Then
-            Response.Redirect("../logout.aspx")
-        End If
-        objCnn = objDB.EstablishConnection()
         langID = Q("LangID")
         If Not Page.IsPostBack Then ShowList()
     End Sub
@@ -24,12 +16,8 @@ Partial Public Class Inventory_SearchDocumentTemplate
         ShowList()
     End Sub
 
-    Private Function Q(ByVal name As String) As Integer
-        Return CInt(Val(Request.QueryString(name)))
-    End Function
-
     Private Sub ShowList()
-        Dim pms As String = "&LangID=" & langID & "&StaffID=" & Q("StaffID") & "&StaffRoleID=" & Q("StaffRoleID") & "&InvenID=" & Q("InvenID")
+        Dim pms As String = PageParameters()
         Dim status As List(Of ListItem_Data) = Documents.Status(langID)
         Dim dt As DataTable = objDB.List("SELECT t.TemplateID, t.TemplateShopID, t.TemplateCode, t.TemplateName, t.TemplateStatus, " &
             "IFNULL(IF(@p2=2, d.DocumentTypeNameThai, d.DocumentTypeName), '') AS TypeName FROM documenttemplate t " &
@@ -39,14 +27,10 @@ Partial Public Class Inventory_SearchDocumentTemplate
         For Each dr As DataRow In dt.Rows
             Dim url As String = "DocumentTemplate.aspx?Action=2&DocumentID=" & dr("TemplateID") & "&DocumentShopID=" & dr("TemplateShopID") & pms
             Dim st As ListItem_Data = status.Find(Function(s) s.Value = CInt(dr("TemplateStatus")))
-            sb.Append("<tr><td><a href=""#"" onclick=""pick('" & url & "');return false;"">" & HttpUtility.HtmlEncode(If(dr("TemplateCode") = "", "-", dr("TemplateCode"))) & "</a></td>")
+            sb.Append("<tr><td>" & PickLink(url, If(dr("TemplateCode") = "", "-", dr("TemplateCode"))) & "</td>")
             sb.Append("<td>" & HttpUtility.HtmlEncode(dr("TemplateName")) & "</td><td>" & HttpUtility.HtmlEncode(dr("TypeName")) & "</td><td>" & If(st Is Nothing, "", st.Text) & "</td></tr>")
         Next
         If dt.Rows.Count = 0 Then sb.Append("<tr><td colspan=""4"">No templates found.</td></tr>")
         ltResult.Text = sb.Append("</table>").ToString()
-    End Sub
-
-    Protected Sub Page_Unload(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Unload
-        objCnn.Close()
     End Sub
 End Class

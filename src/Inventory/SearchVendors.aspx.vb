@@ -1,19 +1,11 @@
 Imports System.Web
 Imports System.Text
-Imports MySql.Data.MySqlClient
-Imports POSMySQL.POSControl
 
 Partial Public Class Inventory_SearchVendors
-    Inherits System.Web.UI.Page
+    Inherits Inventory_WindowPage
 
-    Private objDB As New CDBUtil()
-    Private objCnn As New MySqlConnection
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
-        If Not User.Identity.IsAuthenticated Or Not IsNumeric(Request.QueryString("LangID")) Then
-            Response.Redirect("../logout.aspx")
-        End If
-        objCnn = objDB.EstablishConnection()
         If Not Page.IsPostBack Then ShowList()
     End Sub
 
@@ -21,13 +13,9 @@ Partial Public Class Inventory_SearchVendors
         ShowList()
     End Sub
 
-    Private Function Q(ByVal name As String) As Integer
-        Return CInt(Val(Request.QueryString(name)))
-    End Function
-
     Private Sub ShowList()
         Dim back As String = "DocumentTemplate.aspx?Action=" & Q("Action") & "&DocumentID=" & Q("DocumentID") & "&DocumentShopID=" & Q("DocumentShopID")
-        Dim pms As String = "&LangID=" & Q("LangID") & "&StaffID=" & Q("StaffID") & "&StaffRoleID=" & Q("StaffRoleID") & "&InvenID=" & Q("InvenID")
+        Dim pms As String = PageParameters()
         ' The page lists the vendors of a group that belong to the group's shop.
         Dim dt As DataTable = objDB.List("SELECT g.VendorGroupID, g.VendorGroupName, v.VendorID, v.VendorCode, v.VendorName FROM vendors v " &
             "INNER JOIN vendorgroup g ON g.VendorGroupID=v.VendorGroupID AND g.ShopID=v.ShopID " &
@@ -36,14 +24,10 @@ Partial Public Class Inventory_SearchVendors
         For Each dr As DataRow In dt.Rows
             Dim url As String = back & "&vendorGroupID=" & dr("VendorGroupID") & "&vendorID=" & dr("VendorID") & pms
             sb.Append("<tr><td>" & HttpUtility.HtmlEncode(dr("VendorGroupName")) & "</td>")
-            sb.Append("<td><a href=""#"" onclick=""pick('" & url & "');return false;"">" & HttpUtility.HtmlEncode(dr("VendorCode")) & "</a></td>")
+            sb.Append("<td>" & PickLink(url, dr("VendorCode")) & "</td>")
             sb.Append("<td>" & HttpUtility.HtmlEncode(dr("VendorName")) & "</td></tr>")
         Next
         If dt.Rows.Count = 0 Then sb.Append("<tr><td colspan=""3"">No vendors found.</td></tr>")
         ltResult.Text = sb.Append("</table>").ToString()
-    End Sub
-
-    Protected Sub Page_Unload(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Unload
-        objCnn.Close()
     End Sub
 End Class
