@@ -70,6 +70,7 @@ http {
   scgi_temp_path $RUN/nginx-temp/scgi;
   server {
     listen 127.0.0.1:8088;
+    charset utf-8;
     root $ROOT/src;
     location / {
       fastcgi_pass 127.0.0.1:9088;

@@ -1,4 +1,4 @@
-<%@ Page Language="C#" AutoEventWireup="false" CodeBehind="DocumentTemplate.aspx.vb" Inherits="Inventory_DocumentTemplate" ContentType="text/html; charset=utf-8" %>
+<%@ Page Language="C#" AutoEventWireup="false" CodeBehind="DocumentTemplate.aspx.vb" Inherits="Inventory_DocumentTemplate" %>
 <%@ Register TagPrefix="uc" TagName="Menu" Src="~/UserControl/Menu.ascx" %>
 <%@ Register TagPrefix="uc" TagName="Footer" Src="~/UserControl/Footer.ascx" %>
 <!DOCTYPE html>
