@@ -6,7 +6,7 @@ Namespace POSMySQL.POSControl
 
         Public Function EstablishConnection() As MySqlConnection
             Dim cnn As New MySqlConnection("Server=" & ConfigurationManager.AppSettings("DBServer") & ";Database=" & ConfigurationManager.AppSettings("DBName") & _
-                ";Uid=" & ConfigurationManager.AppSettings("DBUser") & ";Pwd=" & ConfigurationManager.AppSettings("DBPassword") & ";CharSet=utf8mb4;SslMode=None;AllowUserVariables=True")
+                ";Uid=" & ConfigurationManager.AppSettings("DBUser") & ";Pwd=" & ConfigurationManager.AppSettings("DBPassword") & ";CharSet=utf8mb4;SslMode=None")
             cnn.Open()
             Return cnn
         End Function
