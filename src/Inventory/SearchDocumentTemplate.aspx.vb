@@ -9,11 +9,7 @@ Partial Public Class Inventory_SearchDocumentTemplate
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
         langID = Q("LangID")
-        If Not Page.IsPostBack Then ShowList()
-    End Sub
-
-    Protected Sub btnSearch_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSearch.Click
-        ShowList()
+        ShowList() ' the Search button posts back with the text to search for
     End Sub
 
     Private Sub ShowList()

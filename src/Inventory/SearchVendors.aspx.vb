@@ -4,13 +4,8 @@ Imports System.Text
 Partial Public Class Inventory_SearchVendors
     Inherits Inventory_WindowPage
 
-
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
-        If Not Page.IsPostBack Then ShowList()
-    End Sub
-
-    Protected Sub btnSearch_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSearch.Click
-        ShowList()
+        ShowList() ' the Search button posts back with the text to search for
     End Sub
 
     Private Sub ShowList()
