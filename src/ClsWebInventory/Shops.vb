@@ -6,7 +6,6 @@ Imports POSMySQL.POSControl
 Namespace ClsWebInventory
     Public Class Shop_Data
         Public ShopID As Integer
-        Public ShopCode As String = ""
         Public ShopName As String = ""
     End Class
 
@@ -24,10 +23,10 @@ Namespace ClsWebInventory
 
         ' The inventories that a staff role may use.
         Public Shared Function InventoryDefault(ByVal objDB As CDBUtil, ByVal objCnn As MySqlConnection, ByVal staffRoleID As Integer, ByRef shops As List(Of Shop_Data), ByRef errMsg As String) As Boolean
-            Dim dt As DataTable = objDB.List("SELECT s.ShopID, s.ShopCode, s.ShopName FROM shops s INNER JOIN staffroleinventory r ON r.ShopID=s.ShopID WHERE r.StaffRoleID=@p0 ORDER BY s.ShopID", objCnn, staffRoleID)
+            Dim dt As DataTable = objDB.List("SELECT s.ShopID, s.ShopName FROM shops s INNER JOIN staffroleinventory r ON r.ShopID=s.ShopID WHERE r.StaffRoleID=@p0 ORDER BY s.ShopID", objCnn, staffRoleID)
             shops = New List(Of Shop_Data)
             For Each dr As DataRow In dt.Rows
-                shops.Add(New Shop_Data With {.ShopID = dr("ShopID"), .ShopCode = dr("ShopCode"), .ShopName = dr("ShopName")})
+                shops.Add(New Shop_Data With {.ShopID = dr("ShopID"), .ShopName = dr("ShopName")})
             Next
             Return True
         End Function

@@ -4,7 +4,6 @@ Imports pRoMiSeLanguage
 
 Namespace ClsWebInventory
     Public Class Staff_Data
-        Public StaffID As Integer
         Public StaffFirstName As String = ""
         Public StaffLastName As String = ""
     End Class
@@ -17,7 +16,6 @@ Namespace ClsWebInventory
                 errMsg = "Staff " & staffID & " not found"
                 Return False
             End If
-            staff.StaffID = staffID
             staff.StaffFirstName = dt.Rows(0)("StaffFirstName")
             staff.StaffLastName = dt.Rows(0)("StaffLastName")
             Return True

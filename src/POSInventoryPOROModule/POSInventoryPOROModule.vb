@@ -50,10 +50,10 @@ Namespace POSInventoryPOROModule
         End Function
 
         Private Function FindMaterial(ByVal materialCode As String, ByVal where As String, ByRef listMaterial As List(Of ListMaterialDetail_Data), ByRef resultText As String) As Boolean
-            Dim dt As DataTable = objDB.List("SELECT m.MaterialID, m.MaterialCode, m.MaterialName, m.MaterialTaxType, m.AddAmount, IFNULL(u.UnitLargeID, 0) AS AddUnitLargeID FROM materials m " &
+            Dim dt As DataTable = objDB.List("SELECT m.MaterialID, m.MaterialName, m.MaterialTaxType, m.AddAmount, IFNULL(u.UnitLargeID, 0) AS AddUnitLargeID FROM materials m " &
                 "LEFT JOIN materialunit u ON u.MaterialID=m.MaterialID AND u.IsDefault=1 WHERE m.MaterialCode=@p0" & where, objCnn, materialCode)
             For Each dr As DataRow In dt.Rows
-                listMaterial.Add(New ListMaterialDetail_Data With {.MaterialID = dr("MaterialID"), .MaterialCode = dr("MaterialCode"), .MaterialName = dr("MaterialName"),
+                listMaterial.Add(New ListMaterialDetail_Data With {.MaterialID = dr("MaterialID"), .MaterialName = dr("MaterialName"),
                     .MaterialTaxType = dr("MaterialTaxType"), .AddAmount = dr("AddAmount"), .AddUnitLargeID = dr("AddUnitLargeID")})
             Next
             If dt.Rows.Count = 0 Then resultText = "No Data"

@@ -46,7 +46,6 @@ Namespace POSInventoryPOROModule
 
     Public Class ListMaterialDetail_Data
         Public MaterialID As Integer
-        Public MaterialCode As String = ""
         Public MaterialName As String = ""
         Public MaterialTaxType As Integer
         Public AddAmount As Decimal
