@@ -16,7 +16,7 @@ INSERT INTO unitlarge VALUES (1, 'Kg'), (2, 'Box'), (3, 'Piece'), (4, 'Pack');
 INSERT INTO materials VALUES
  (1, 'M001', 'Chicken Breast', 1, 0, 5),
  (2, 'M002', 'Jasmine Rice', 1, 0, 1),
- (3, 'M003', 'Paper Cup', 0, 0, 100),
+ (3, 'M003', 'Paper Cup <8 oz>', 0, 0, 100),
  (4, 'P001', 'Curry Paste', 1, 1, 2);
 INSERT INTO materialunit VALUES
  (1, 1, 85, 1), (1, 2, 800, 0),

@@ -66,23 +66,30 @@ Public Class HeaderTests
         Assert.Equal("50", Site.Attr(Tag(html, "txtTemplateCode"), "maxlength"))
     End Sub
 
-    <Fact>
-    Public Sub BranchWorksOnlyWhileHeadOfficeAnswers()
-        Dim id = Site.MakeTemplate(17, "H13")
+    <Theory>
+    <InlineData("IPConnection", "no-such-host")>
+    <InlineData("DatabaseName", "no_such_db")>
+    Public Sub BranchWorksOnlyWhileHeadOfficeAnswers(column As String, broken As String)
+        Dim id = Site.MakeTemplate(17, "BRANCH")
         Dim url = Site.PageUrl.Replace("InvenID=1", "InvenID=2") & "&Action=2&DocumentTypeID=17&DocumentID=" & id & "&DocumentShopID=1"
         Dim buttons = {"btnCreateDocument", "btnSeachDocument", "btnSave", "btnCancelDocment"}
+        Dim message = "Cannot connect to head office. Please try again later."
         Dim s = SignedIn()
         Dim html = s.GetPage(url)
-        Assert.Equal("H13", Site.FormValues(html)("txtTemplateCode"))
+        Assert.Equal("BRANCH", Site.FormValues(html)("txtTemplateCode"))
         Assert.All(buttons.Skip(1), Sub(b) Assert.Null(Site.Attr(Tag(html, b), "disabled")))
-        Dim ip = Site.Scalar("SELECT IPConnection FROM shopipconnection WHERE ShopID=1")
+        Dim good = Site.Scalar("SELECT " & column & " FROM shopipconnection WHERE ShopID=1")
+        Dim posted As Site.Reply
         Try
-            Site.Sql("UPDATE shopipconnection SET IPConnection='no-such-host' WHERE ShopID=1")
+            Site.Sql("UPDATE shopipconnection SET " & column & "=@p0 WHERE ShopID=1", broken)
+            posted = s.Post(url, html, "btnCreateDocument", "ddlVendorGroup", "1")
             html = s.GetPage(url)
         Finally
-            Site.Sql("UPDATE shopipconnection SET IPConnection=@p0 WHERE ShopID=1", ip)
+            Site.Sql("UPDATE shopipconnection SET " & column & "=@p0 WHERE ShopID=1", good)
         End Try
+        Assert.Equal(200, posted.Status)
+        Assert.Contains(message, posted.Body)
         Assert.All(buttons, Sub(b) Assert.NotNull(Site.Attr(Tag(html, b), "disabled")))
-        Assert.Contains("Cannot connect to head office. Please try again later.", html)
+        Assert.Contains(message, html)
     End Sub
 End Class

@@ -47,7 +47,7 @@ Public Class TemplateTests
         Dim id = Site.MakeTemplate(17, "OPEN" & action, New Object() {10, 1, 1, 2, 0, 0, 0, 0}, New Object() {20, 3, 3, 50, 0, 0, 0, 0})
         Dim html = s.GetPage(Site.TemplateUrl(id, action))
         Assert.Equal("OPEN" & action, Site.FormValues(html)("txtTemplateCode"))
-        Assert.Matches(">M001</a>.*>M003</a>", html)
+        Assert.Matches(">M001</a>.*>M003</a></td>\s*<td[^>]*>Paper Cup &lt;8 oz&gt;</td>", html)
         For Each part In {"xHeader", "xButton"}
             Dim tag = Regex.Match(html, "<div\b[^>]*\bid=""" & part & """[^>]*>").Value
             Assert.NotEqual("", tag)

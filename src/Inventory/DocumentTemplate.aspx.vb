@@ -162,7 +162,7 @@ Partial Public Class Inventory_DocumentTemplate
                         If DBName <> "" And IPServer <> "" Then
                             Try
                                 If ClsWebInventory.Shops.PingHost(IPServer) = True Then
-                                    objCnnHQ = objDBHQ.EstablishConnection()
+                                    objCnnHQ = objDBHQ.EstablishConnection(IPServer, DBName)
                                     objInv = New POSInventoryPOROModule.POSInventoryPOROModule(objDBHQ, objCnnHQ, staffID, InvId, langID)
                                     checkConHQ = True
                                 Else
@@ -178,9 +178,9 @@ Partial Public Class Inventory_DocumentTemplate
                                     Exit Sub
                                 End If
                             Catch ex As Exception
+                                msgResponse.Text = msgCheckHQ
+                                checkConHQ = False
                                 If Not Page.IsPostBack Then
-                                    msgResponse.Text = msgCheckHQ
-                                    checkConHQ = False
                                     btnCreateDocument.Disabled = True
                                     btnSeachDocument.Disabled = True
                                     btnSave.Disabled = True
@@ -692,13 +692,13 @@ Partial Public Class Inventory_DocumentTemplate
 
                     sbRows.Append("<td style=""text-align:center;""><input type=""checkbox"" id=""cb" & i & """ class=""chks_12"" name=""chk"" value=""" & objDocData.TemplateDetailList(i).DocDetailID & """></td>")
                     If objDocData.TemplateStatus = 1 Then
-                        sbRows.Append("<td style=""text-align:left;""><a href=""DocumentTemplate.aspx?Action=3&ModeEdit=1&DocDetailID=" & objDocData.TemplateDetailList(i).DocDetailID & "&DocumentID=" & hdfDocumentID.Value & "&DocumentShopID=" & hdfDocumentShopID.Value & "&DocDetailOrdering=" & (i + 2) * 10 & "-" & 2 & "-" & objDocData.TemplateDetailList(i).DocDetailOrdering & pms_url & """>" + objDocData.TemplateDetailList(i).MaterialCode + "</a></td>")
+                        sbRows.Append("<td style=""text-align:left;""><a href=""DocumentTemplate.aspx?Action=3&ModeEdit=1&DocDetailID=" & objDocData.TemplateDetailList(i).DocDetailID & "&DocumentID=" & hdfDocumentID.Value & "&DocumentShopID=" & hdfDocumentShopID.Value & "&DocDetailOrdering=" & (i + 2) * 10 & "-" & 2 & "-" & objDocData.TemplateDetailList(i).DocDetailOrdering & pms_url & """>" + HttpUtility.HtmlEncode(objDocData.TemplateDetailList(i).MaterialCode) + "</a></td>")
                     Else
-                        sbRows.Append("<td style=""text-align:left;"">" + objDocData.TemplateDetailList(i).MaterialCode + "</td>")
+                        sbRows.Append("<td style=""text-align:left;"">" + HttpUtility.HtmlEncode(objDocData.TemplateDetailList(i).MaterialCode) + "</td>")
                     End If
 
 
-                    sbRows.Append(" <td style=""text-align:left;"">" + objDocData.TemplateDetailList(i).MaterialName + "</td>")
+                    sbRows.Append(" <td style=""text-align:left;"">" + HttpUtility.HtmlEncode(objDocData.TemplateDetailList(i).MaterialName) + "</td>")
 
                     Select Case docSetting.UsePrice
                         Case 1
@@ -763,13 +763,13 @@ Partial Public Class Inventory_DocumentTemplate
 
                     sbRows2.Append("<td style=""text-align:center;""><input type=""checkbox"" id=""cb" & i & """ class=""chks_12"" name=""chk"" value=""" & objDocData.TemplateDetailList(i).DocDetailID & """></td>")
                     If objDocData.TemplateStatus = 1 Then
-                        sbRows2.Append("<td style=""text-align:left;""><a href=""DocumentTemplate.aspx?Action=3&ModeEdit=1&DocDetailID=" & objDocData.TemplateDetailList(i).DocDetailID & "&DocumentID=" & hdfDocumentID.Value & "&DocumentShopID=" & hdfDocumentShopID.Value & "&DocDetailOrdering=" & (i + 2) * 10 & "-" & 2 & "-" & objDocData.TemplateDetailList(i).DocDetailOrdering & pms_url & """>" + objDocData.TemplateDetailList(i).MaterialCode + "</a></td>")
+                        sbRows2.Append("<td style=""text-align:left;""><a href=""DocumentTemplate.aspx?Action=3&ModeEdit=1&DocDetailID=" & objDocData.TemplateDetailList(i).DocDetailID & "&DocumentID=" & hdfDocumentID.Value & "&DocumentShopID=" & hdfDocumentShopID.Value & "&DocDetailOrdering=" & (i + 2) * 10 & "-" & 2 & "-" & objDocData.TemplateDetailList(i).DocDetailOrdering & pms_url & """>" + HttpUtility.HtmlEncode(objDocData.TemplateDetailList(i).MaterialCode) + "</a></td>")
                     Else
-                        sbRows2.Append("<td style=""text-align:left;"">" + objDocData.TemplateDetailList(i).MaterialCode + "</td>")
+                        sbRows2.Append("<td style=""text-align:left;"">" + HttpUtility.HtmlEncode(objDocData.TemplateDetailList(i).MaterialCode) + "</td>")
                     End If
 
 
-                    sbRows2.Append(" <td style=""text-align:left;"">" + objDocData.TemplateDetailList(i).MaterialName + "</td>")
+                    sbRows2.Append(" <td style=""text-align:left;"">" + HttpUtility.HtmlEncode(objDocData.TemplateDetailList(i).MaterialName) + "</td>")
 
                     Select Case docSetting.UsePrice
                         Case 1
@@ -913,7 +913,7 @@ Partial Public Class Inventory_DocumentTemplate
                 Me.btnSaveMaterial.Disabled = False
                 txtCode.Text = materialCode
                 txtAmount.Text = materialAmount.ToString(formatObject.MaterialQtyFormat, InvC)
-                lbMaterialName.Text = materialResult(0).MaterialName
+                lbMaterialName.Text = HttpUtility.HtmlEncode(materialResult(0).MaterialName)
                 lbMaterialName.ForeColor = Drawing.Color.Black
                 txtDiscount.Text = materialDiscount.ToString(formatObject.CurrencyFormat, InvC)
 
@@ -960,7 +960,7 @@ Partial Public Class Inventory_DocumentTemplate
                 If materialResult.Count > 0 Then
                     Me.btnSaveMaterial.Disabled = False
                     txtCode.Text = Request.QueryString("MaterialCode")
-                    lbMaterialName.Text = materialResult(0).MaterialName
+                    lbMaterialName.Text = HttpUtility.HtmlEncode(materialResult(0).MaterialName)
                     lbMaterialName.ForeColor = Drawing.Color.Black
                     txtAmount.Text = materialResult(0).AddAmount.ToString(formatObject.MaterialQtyFormat, InvC)
                     txtDiscount.Text = Zero.ToString(formatObject.CurrencyFormat, InvC)
@@ -1050,7 +1050,7 @@ Partial Public Class Inventory_DocumentTemplate
                 ddlvendorvattype.Enabled = False
 
             Case -1                ' Document All
-                If objInv.StaffCanPODocument Then
+                If checkConHQ AndAlso objInv.StaffCanPODocument Then
                     btnCreateDocument.Disabled = False
                 Else
                     btnCreateDocument.Disabled = True
@@ -1180,7 +1180,7 @@ Partial Public Class Inventory_DocumentTemplate
 
                 If materialResult.Count > 0 Then
                     Me.btnSaveMaterial.Disabled = False
-                    lbMaterialName.Text = materialResult(0).MaterialName
+                    lbMaterialName.Text = HttpUtility.HtmlEncode(materialResult(0).MaterialName)
                     lbMaterialName.ForeColor = Drawing.Color.Black
                     txtAmount.Text = materialResult(0).AddAmount.ToString(formatObject.MaterialQtyFormat, InvC)
 
@@ -1236,7 +1236,7 @@ Partial Public Class Inventory_DocumentTemplate
                 materialResult = SearchMaterialByCodeAndName(docData, materialCodeText, msgText)
                 If materialResult.Count > 0 Then
                     Me.btnSaveMaterial.Disabled = False
-                    lbMaterialName.Text = materialResult(0).MaterialName
+                    lbMaterialName.Text = HttpUtility.HtmlEncode(materialResult(0).MaterialName)
                     lbMaterialName.ForeColor = Drawing.Color.Black
                     txtAmount.Text = materialAmount.ToString(formatObject.MaterialQtyFormat, InvC)
                     Call UnitName(docData, focusControls, -1, materialResult(0).MaterialID, ddlUnit.SelectedValue, Request.QueryString("DocumentShopID"))
@@ -1847,7 +1847,7 @@ Partial Public Class Inventory_DocumentTemplate
                 End Select
             End If
         Catch ex As Exception
-
+            msgResponse.Text = ex.Message
         End Try
     End Sub
 
@@ -1881,7 +1881,7 @@ Partial Public Class Inventory_DocumentTemplate
                         currentOrder += 10
                     End If
                 Next
-                objDB.sqlExecute(result.ToString(), objCnn)
+                objDB.sqlExecute(result.ToString(), If(objCnnHQ.State = ConnectionState.Open, objCnnHQ, objCnn))
             End If
         End If
 
@@ -1949,7 +1949,7 @@ Partial Public Class Inventory_DocumentTemplate
     End Sub
 
     Protected Sub ddlVendorGroup_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ddlVendorGroup.SelectedIndexChanged
-        Call Me.ShowVendor(ddlVendorGroup.SelectedValue, InvId)
+        If checkConHQ Then Call Me.ShowVendor(ddlVendorGroup.SelectedValue, InvId)
     End Sub
 
     Sub GetDefaultVAT()

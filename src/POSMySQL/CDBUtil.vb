@@ -4,8 +4,9 @@ Imports MySql.Data.MySqlClient
 Namespace POSMySQL.POSControl
     Public Class CDBUtil
 
-        Public Function EstablishConnection() As MySqlConnection
-            Dim cnn As New MySqlConnection("Server=" & ConfigurationManager.AppSettings("DBServer") & ";Database=" & ConfigurationManager.AppSettings("DBName") & _
+        ' Opens the database of the settings, or the given server and database with the settings' user.
+        Public Function EstablishConnection(Optional ByVal server As String = Nothing, Optional ByVal dbName As String = Nothing) As MySqlConnection
+            Dim cnn As New MySqlConnection("Server=" & If(server, ConfigurationManager.AppSettings("DBServer")) & ";Database=" & If(dbName, ConfigurationManager.AppSettings("DBName")) & _
                 ";Uid=" & ConfigurationManager.AppSettings("DBUser") & ";Pwd=" & ConfigurationManager.AppSettings("DBPassword") & ";CharSet=utf8mb4;SslMode=None")
             cnn.Open()
             Return cnn
