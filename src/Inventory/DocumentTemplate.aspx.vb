@@ -119,7 +119,6 @@ Partial Public Class Inventory_DocumentTemplate
             Dim errMsg As String = ""
             Dim shops As New List(Of Shop_Data)
             Call ClsWebInventory.Shops.InventoryDefault(objDB, objCnn, staffRoleID, shops, errMsg)
-            Dim tb As New DataTable
 
             If (Request.QueryString("InvenID") = 1) Then
                 headHQOrBranch = 0
@@ -407,7 +406,6 @@ Partial Public Class Inventory_DocumentTemplate
 
     Sub SetLanguage()
         Try
-            Dim languageID As Integer = 0
             Dim langFile As String
             langFile = "Language02.xml"
 
@@ -475,16 +473,12 @@ Partial Public Class Inventory_DocumentTemplate
     End Sub
 
     Sub ShowReport(ByVal objDocData As DocumentTemplate_Data, ByVal actionBy As FocusControl)
-        Dim trs As String = ""
-        Dim trs2 As String = ""
-        Dim trs3 As String = ""
         Dim sbRows As System.Text.StringBuilder
         Dim sbRows2 As System.Text.StringBuilder
         Dim sbFooter As System.Text.StringBuilder
         Dim counter As Integer = 0
         Dim selIndex As Integer = 0
         Dim styleText As String = ""
-        Dim styleText2 As String = ""
         Dim isChecked As Boolean = False
         Dim msgText As String = ""
         Dim materialCode As String = ""
@@ -1115,8 +1109,6 @@ Partial Public Class Inventory_DocumentTemplate
 
     Sub UnitName(ByVal docData As DocumentTemplate_Data, ByVal actionby As FocusControl, ByVal editDocDetailID As Integer, ByVal materialID As Integer, ByVal selUnitID As Integer, ByVal ShopID As Integer)
         Dim materialUnitResult As New List(Of MaterialUnitForDocDetail_Data)
-        Dim defaultUnitDesc As String = ""
-        Dim errMsg As String = ""
         Dim defaultUnitID As Integer = 0
         Dim defaultPrivce As Decimal = 0
         Dim ddl As ListItem
@@ -1167,7 +1159,6 @@ Partial Public Class Inventory_DocumentTemplate
 
     Sub InitailMaterialInControl(ByVal actionBy As FocusControl)
         Dim msgText As String = ""
-        Dim materialAmount As Decimal = 0
         Dim materialResult As List(Of ListMaterialDetail_Data)
 
         If LoadNewDocument(Request.QueryString("DocumentShopID"), Request.QueryString("DocumentID"), Request.QueryString("OldDocumentShopID"), Request.QueryString("OldDocumentID"), msgText) Then
@@ -1197,7 +1188,6 @@ Partial Public Class Inventory_DocumentTemplate
 
 
                     Call UnitName(docData, FocusControl.Code, -1, materialResult(0).MaterialID, useUnitID, Request.QueryString("DocumentShopID"))
-                    If IsNumeric(txtAmount.Text) Then materialAmount = txtAmount.Text
                 Else
                     Me.btnSaveMaterial.Disabled = True
                     lbMaterialName.Text = "No Data"
@@ -1590,7 +1580,6 @@ Partial Public Class Inventory_DocumentTemplate
         Dim msgText As String = ""
         Dim newDocID As Integer = 0
         Dim newDocShopID As Integer = 0
-        Dim newDocDate(2) As String
         Dim FromDate As DateTime = Nothing
         Dim ToDate As DateTime = Nothing
 
@@ -1654,7 +1643,6 @@ Partial Public Class Inventory_DocumentTemplate
             End If
         End If
 
-        Dim templateDate(2) As String
         Dim FromDate As DateTime = Nothing
         Dim ToDate As DateTime = Nothing
 
@@ -1750,7 +1738,6 @@ Partial Public Class Inventory_DocumentTemplate
     Protected Sub btnSaveMaterial_ServerClick(sender As Object, e As EventArgs) Handles btnSaveMaterial.ServerClick
         Dim docUsePrice As Integer = 0
         docUsePrice = ClsWebInventory.Documents.IsDocumentTemplateUsePriceColumn(objDB, objCnn, langID, ddlDocumentType.SelectedValue)
-        Dim counter As Integer
         Try
             If checkConHQ Then
                 Select Case docUsePrice
