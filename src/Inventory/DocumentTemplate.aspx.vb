@@ -1725,13 +1725,13 @@ Partial Public Class Inventory_DocumentTemplate
 
     Protected Sub btnSearchVendor_Click(sender As Object, e As EventArgs) Handles btnSearchVendor.Click
         Dim jsString As String = ""
-        Dim x As Integer
+        Dim action As Integer
         If Not Request.QueryString("Action") Is Nothing Then
-            x = CInt(Request.QueryString("Action"))
+            action = CInt(Request.QueryString("Action"))
         Else
-            x = 1
+            action = 1
         End If
-        jsString = "window.open('SearchVendors.aspx?Action=" & x & "&RequestFormID=DocumentTemplate&DocumentID=" & hdfDocumentID.Value & "&DocumentShopID=" & hdfDocumentShopID.Value & pms_url & "', '', 'width=800,height=600,toolbar=0,location=0,directories=0,status=0,menuBar=0,scrollBars=1,resizable=1' ); newWindow.focus()"
+        jsString = "window.open('SearchVendors.aspx?Action=" & action & "&RequestFormID=DocumentTemplate&DocumentID=" & hdfDocumentID.Value & "&DocumentShopID=" & hdfDocumentShopID.Value & pms_url & "', '', 'width=800,height=600,toolbar=0,location=0,directories=0,status=0,menuBar=0,scrollBars=1,resizable=1' ); newWindow.focus()"
         Page.ClientScript.RegisterStartupScript(Me.GetType(), "KEY", jsString, True)
     End Sub
 
@@ -1887,25 +1887,21 @@ Partial Public Class Inventory_DocumentTemplate
 
             chkBoxList = Request.Form("chk")
 
-            Dim result As String = ""
             Dim q As Integer
             If chkBoxList <> "" Then
 
-                result = chkBoxList
-
-                If result.IndexOf(",") >= 0 Then
-                    Dim rr As String = result
-                    Dim res2() As String
-                    res2 = rr.Split(",")
+                If chkBoxList.IndexOf(",") >= 0 Then
+                    Dim chkBoxValues() As String
+                    chkBoxValues = chkBoxList.Split(",")
                     ReDim docDetailList(-1)
-                    For q = 0 To res2.Length - 1
+                    For q = 0 To chkBoxValues.Length - 1
                         ReDim Preserve docDetailList(UBound(docDetailList) + 1)
-                        docDetailList(UBound(docDetailList)) = CInt(res2(q))
+                        docDetailList(UBound(docDetailList)) = CInt(chkBoxValues(q))
                     Next
                 Else
                     ReDim docDetailList(-1)
                     ReDim Preserve docDetailList(UBound(docDetailList) + 1)
-                    docDetailList(UBound(docDetailList)) = CInt(result)
+                    docDetailList(UBound(docDetailList)) = CInt(chkBoxList)
                 End If
 
                 If docDetailList.Count > 0 Then
